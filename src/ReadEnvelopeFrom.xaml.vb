@@ -216,7 +216,7 @@ Public Class ReadEnvelopeFrom
         lblCaption.Foreground = System.Windows.Media.Brushes.Black
     End Sub
 
-    Private Sub SaveMenuBtn_Click(sender As Object, e As RoutedEventArgs) Handles ReadFromAutoCADBtn.Click
+    Private Sub ReadFromAutoCADBtn_Click(sender As Object, e As RoutedEventArgs) Handles ReadFromAutoCADBtn.Click
         ' The choice must be stored before the call below, because that call redraws the caption
         ' and icon from SelectedType. The event is raised only after the menu is closed and the
         ' main button is updated.
@@ -228,7 +228,7 @@ Public Class ReadEnvelopeFrom
         btnMain_MouseLeave(btnMain, Nothing)
         RaiseEvent AutoCADClicked()
     End Sub
-    Private Sub SaveAsMenuBtn_Click(sender As Object, e As RoutedEventArgs) Handles ReadFromInventorBtn.Click
+    Private Sub ReadFromInventorBtn_Click(sender As Object, e As RoutedEventArgs) Handles ReadFromInventorBtn.Click
         SelectedType = strInventor
         If oContextMenu IsNot Nothing Then
             oContextMenu.IsOpen = False
@@ -250,26 +250,26 @@ Public Class ReadEnvelopeFrom
     ''' The handler sits on the panel, not on the button, so the whole row lights up, including the
     ''' icon area.
     ''' </summary>
-    Private Sub Save_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromAutoCADPnl.MouseEnter
+    Private Sub ReadFromAutoCADPnl_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromAutoCADPnl.MouseEnter
         ReadFromAutoCADBtn.Background = System.Windows.Media.Brushes.Gray
         ReadFromAutoCADPnl.Background = System.Windows.Media.Brushes.Gray
         ReadFromAutoCADBtn.Foreground = System.Windows.Media.Brushes.White
         AutoCADMenuImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADW, UriKind.Relative))
     End Sub
 
-    Private Sub Save_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromAutoCADPnl.MouseLeave
+    Private Sub ReadFromAutoCADPnl_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromAutoCADPnl.MouseLeave
         ReadFromAutoCADBtn.Background = System.Windows.Media.Brushes.White
         ReadFromAutoCADPnl.Background = System.Windows.Media.Brushes.White
         ReadFromAutoCADBtn.Foreground = System.Windows.Media.Brushes.Black
         AutoCADMenuImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADB, UriKind.Relative))
     End Sub
-    Private Sub SaveAs_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromInventorPnl.MouseEnter
+    Private Sub ReadFromInventorPnl_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromInventorPnl.MouseEnter
         ReadFromInventorBtn.Background = System.Windows.Media.Brushes.Gray
         ReadFromInventorPnl.Background = System.Windows.Media.Brushes.Gray
         ReadFromInventorBtn.Foreground = System.Windows.Media.Brushes.White
         InventorMenuImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriInventorW, UriKind.Relative))
     End Sub
-    Private Sub SaveAs_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromInventorPnl.MouseLeave
+    Private Sub ReadFromInventorPnl_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ReadFromInventorPnl.MouseLeave
         ReadFromInventorBtn.Background = System.Windows.Media.Brushes.White
         ReadFromInventorPnl.Background = System.Windows.Media.Brushes.White
         ReadFromInventorBtn.Foreground = System.Windows.Media.Brushes.Black
