@@ -289,11 +289,11 @@ Public Class ReadEnvelopeFrom
         SolidworksMenuImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriSolidworksB, UriKind.Relative))
     End Sub
 
-    Private Sub UserControl1_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub ReadEnvelopeFrom_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         AddSubMenusToContextMenu2()
     End Sub
 
-    Private Sub UserControl1_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+    Private Sub ReadEnvelopeFrom_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         ' Closes the menu so it does not stay open after the control leaves the tree. Loaded
         ' builds a new one.
         If oContextMenu IsNot Nothing Then
