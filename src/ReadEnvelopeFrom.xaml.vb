@@ -54,7 +54,7 @@ Public Class ReadEnvelopeFrom
     ''' Runs on every Loaded and rebuilds all three menu rows. Widths come from ActualWidth at that
     ''' moment, so a later resize does not update them.
     ''' </summary>
-    Private Sub AddSubMenusToContextMenu2()
+    Private Sub AddSubMenusToContextMenu()
         If oContextMenu Is Nothing Then oContextMenu = New ContextMenu()
 
         Try
@@ -290,7 +290,7 @@ Public Class ReadEnvelopeFrom
     End Sub
 
     Private Sub ReadEnvelopeFrom_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        AddSubMenusToContextMenu2()
+        AddSubMenusToContextMenu()
     End Sub
 
     Private Sub ReadEnvelopeFrom_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
