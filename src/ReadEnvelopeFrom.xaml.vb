@@ -44,7 +44,7 @@ Public Class ReadEnvelopeFrom
     Private WithEvents InventorMenuImg As Image
     Private WithEvents SolidworksMenuImg As Image
 
-    Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnDropDown_Click(sender As Object, e As RoutedEventArgs)
         ' Relies on the menu built in the Loaded handler. Unloaded sets it to Nothing until the
         ' next Loaded.
         oContextMenu.IsOpen = True
