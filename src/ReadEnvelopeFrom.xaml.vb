@@ -190,13 +190,13 @@ Public Class ReadEnvelopeFrom
     Private Sub btnMain_MouseEnter(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles btnMain.MouseEnter
         If SelectedType = strAutoCAD Then
             lblCaption.Content = "Read From AutoCAD"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADW, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADW, UriKind.Relative))
         ElseIf SelectedType = strInventor Then
             lblCaption.Content = "Read From Inventor Drawing"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriInventorW, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriInventorW, UriKind.Relative))
         ElseIf SelectedType = strSolidWorks Then
             lblCaption.Content = "Read From SolidWorks Drawing"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriSolidworksW, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriSolidworksW, UriKind.Relative))
         End If
         lblCaption.Foreground = System.Windows.Media.Brushes.White
     End Sub
@@ -205,13 +205,13 @@ Public Class ReadEnvelopeFrom
     Private Sub btnMain_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles btnMain.MouseLeave
         If SelectedType = strAutoCAD Then
             lblCaption.Content = "Read From AutoCAD"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADB, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriAutoCADB, UriKind.Relative))
         ElseIf SelectedType = strInventor Then
             lblCaption.Content = "Read From Inventor Drawing"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriInventorB, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriInventorB, UriKind.Relative))
         ElseIf SelectedType = strSolidWorks Then
             lblCaption.Content = "Read From SolidWorks Drawing"
-            Image1.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriSolidworksB, UriKind.Relative))
+            imgMain.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(strUriSolidworksB, UriKind.Relative))
         End If
         lblCaption.Foreground = System.Windows.Media.Brushes.Black
     End Sub
