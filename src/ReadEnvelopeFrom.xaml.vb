@@ -132,8 +132,6 @@ Public Class ReadEnvelopeFrom
 
         ReadFromSolidworksPnl.HorizontalAlignment = HorizontalAlignment.Left
 
-        ReadFromSolidworksPnl.HorizontalAlignment = HorizontalAlignment.Left
-
         ' A margin of -5 extends each row 5 px past its menu item slot on every side.
         ReadFromAutoCADPnl.Margin = New Thickness(-5)
         ReadFromInventorPnl.Margin = New Thickness(-5)
